@@ -1,0 +1,134 @@
+' Stand-in for Nevron Diagram (commercial, served by no registry): the Windows Forms view that
+' paints a drawing document, and the button, with only the members that the WorldMap program calls.
+' Labels, rulers, grid, ports and arrowheads are not drawn.
+Imports System.Drawing.Drawing2D
+Imports Nevron.Diagram
+Imports Nevron.GraphicsCore
+
+Namespace Nevron.Diagram.WinForm
+
+    Public Class NViewPart
+        Public Property Visible As Boolean = True
+    End Class
+
+    Public Class NGlobalVisibility
+        Public Property ShowPorts As Boolean = True
+        Public Property ShowArrowheads As Boolean = True
+    End Class
+
+    Public Class NDrawingView
+        Inherits ScrollableControl
+
+        Private m_Document As NDrawingDocument
+        Public ReadOnly Grid As New NViewPart()
+        Public ReadOnly VerticalRuler As New NViewPart()
+        Public ReadOnly HorizontalRuler As New NViewPart()
+        Public ReadOnly GlobalVisibility As New NGlobalVisibility()
+        Public Property DesignTimeState As NBinaryState
+        Public Property ScaleX As Single = 1
+        Public Property ScaleY As Single = 1
+
+        Public Sub New()
+            DoubleBuffered = True
+            AutoScroll = True
+        End Sub
+
+        Public Property Document As NDrawingDocument
+            Get
+                Return m_Document
+            End Get
+            Set(ByVal value As NDrawingDocument)
+                m_Document = value
+                If value IsNot Nothing Then value.View = Me
+                Zoom(ScaleX)
+            End Set
+        End Property
+
+        ''' <summary>Sets both scales, scrolls when the zoomed document is larger than the view, and repaints.</summary>
+        Public Sub Zoom(ByVal factor As Single)
+            ScaleX = factor
+            ScaleY = factor
+            If m_Document IsNot Nothing Then
+                AutoScrollMinSize = New Size(CInt(m_Document.Bounds.Width * ScaleX), CInt(m_Document.Bounds.Height * ScaleY))
+            End If
+            Invalidate()
+        End Sub
+
+        ''' <summary>Document coordinates to view pixels at the current scale and scroll.</summary>
+        Friend Function DocumentToView() As Matrix
+            Dim m As New Matrix()
+            m.Translate(AutoScrollPosition.X, AutoScrollPosition.Y)
+            m.Scale(ScaleX, ScaleY)
+            m.Translate(-m_Document.Bounds.X, -m_Document.Bounds.Y)
+            Return m
+        End Function
+
+        Private Function IsShown(ByVal layer As NLayer) As Boolean
+            Return Not layer.EnableShowInZoomRange OrElse ScaleX >= layer.MinShowZoomFactor
+        End Function
+
+        Private Shared Function FillColor(ByVal element As NDiagramElement) As Color
+            Dim fill As NColorFillStyle = TryCast(element.Style.FillStyle, NColorFillStyle)
+            Return If(fill Is Nothing, Color.White, fill.Color)
+        End Function
+
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            If m_Document Is Nothing Then Return
+            Dim g As Graphics = e.Graphics
+            Dim bounds As NRectangleF = m_Document.Bounds
+            g.SmoothingMode = SmoothingMode.AntiAlias
+            g.Transform = DocumentToView()
+            Dim background As NColorFillStyle = TryCast(m_Document.BackgroundStyle.FillStyle, NColorFillStyle)
+            If background IsNot Nothing Then
+                Using brush As New SolidBrush(background.Color)
+                    g.FillRectangle(brush, bounds.X, bounds.Y, bounds.Width, bounds.Height)
+                End Using
+            End If
+            Dim stroke As NStrokeStyle = If(m_Document.Style.StrokeStyle, New NStrokeStyle(1, Color.Black))
+            Using pen As New Pen(stroke.Color, stroke.Width / ScaleX)
+                For Each layer As NLayer In m_Document.Layers
+                    If Not IsShown(layer) Then Continue For
+                    For Each element As NDiagramElement In layer.Children
+                        Using brush As New SolidBrush(FillColor(element)), path As GraphicsPath = GetPath(element)
+                            If Not (TypeOf element Is NShape AndAlso Not CType(element, NShape).Closed) Then g.FillPath(brush, path)
+                            g.DrawPath(pen, path)
+                        End Using
+                    Next
+                Next
+            End Using
+        End Sub
+
+        ''' <summary>The element's outline in document coordinates; a point takes its stencil shape or a circle at its size.</summary>
+        Private Function GetPath(ByVal element As NDiagramElement) As GraphicsPath
+            If TypeOf element Is NShape Then Return CType(element, NShape).GetPath()
+            Dim point As NPointElement = CType(element, NPointElement)
+            Dim box As New RectangleF(point.Location.X - point.Size.Width / 2, point.Location.Y - point.Size.Height / 2, point.Size.Width, point.Size.Height)
+            Dim stencil As NCustomPath = Nothing
+            If point.Shape = PointShape.CustomPoint Then stencil = TryCast(m_Document.PointShapeStencil.GetChildByName(point.CustomShapeName), NCustomPath)
+            Dim path As New GraphicsPath()
+            If stencil Is Nothing Then
+                path.AddEllipse(box)
+            Else
+                path.AddPath(stencil.Path, False)
+                Dim shapeBounds As RectangleF = path.GetBounds()
+                Using m As New Matrix()
+                    m.Translate(box.X, box.Y)
+                    m.Scale(box.Width / shapeBounds.Width, box.Height / shapeBounds.Height)
+                    m.Translate(-shapeBounds.X, -shapeBounds.Y)
+                    path.Transform(m)
+                End Using
+            End If
+            Return path
+        End Function
+    End Class
+
+End Namespace
+
+Namespace Nevron.UI.WinForm.Controls
+
+    Public Class NButton
+        Inherits Button
+    End Class
+
+End Namespace
