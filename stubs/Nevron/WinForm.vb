@@ -33,6 +33,11 @@ Namespace Nevron.Diagram.WinForm
             AutoScroll = True
         End Sub
 
+        Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+            MyBase.OnVisibleChanged(e)
+            Zoom(ScaleX)
+        End Sub
+
         Public Property Document As NDrawingDocument
             Get
                 Return m_Document
