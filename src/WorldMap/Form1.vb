@@ -274,7 +274,7 @@ Partial Public Class Form1
     Private Sub NButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NButton1.Click
         Dim T As Nevron.Dom.NNodeTreeEnumerator
 
-        Dim p As NPointElement = Nothing
+        Dim p As NShape = Nothing
         Dim n As String = "abc"
         T = New Nevron.Dom.NNodeTreeEnumerator(NDrawingView1, _
          Filters.NFilters.TypeNShape, -1, Nevron.Dom.TreeTraversalOrder.BreadthFirst)
