@@ -135,6 +135,14 @@ Namespace Nevron.Diagram
     Public Class NDiagramEventSinkService
         Public Event NodeMouseUp As NodeMouseEventHandler
         Public Event NodeClick As NodeViewEventHandler
+
+        Friend Sub OnNodeMouseUp(ByVal args As NNodeMouseEventArgs)
+            RaiseEvent NodeMouseUp(args)
+        End Sub
+
+        Friend Sub OnNodeClick(ByVal args As NNodeViewEventArgs)
+            RaiseEvent NodeClick(args)
+        End Sub
     End Class
 
 End Namespace

@@ -20,6 +20,8 @@ Namespace Nevron.Diagram.WinForm
         Inherits ScrollableControl
 
         Private m_Document As NDrawingDocument
+        Private ReadOnly m_ToolTip As New ToolTip()
+        Private m_HoverShape As NShape
         Public ReadOnly Grid As New NViewPart()
         Public ReadOnly VerticalRuler As New NViewPart()
         Public ReadOnly HorizontalRuler As New NViewPart()
@@ -49,13 +51,21 @@ Namespace Nevron.Diagram.WinForm
             End Set
         End Property
 
-        ''' <summary>Sets both scales, scrolls when the zoomed document is larger than the view, and repaints.</summary>
+        ''' <summary>
+        ''' Sets both scales, scrolls when the zoomed document is larger than the view, keeping the
+        ''' document point at the view's centre in place, and repaints.
+        ''' </summary>
         Public Sub Zoom(ByVal factor As Single)
+            If m_Document IsNot Nothing Then
+                Dim centre As PointF = m_Document.SceneToWorld.InvertPoint(New PointF(ClientSize.Width / 2.0F, ClientSize.Height / 2.0F))
+                ScaleX = factor
+                ScaleY = factor
+                AutoScrollMinSize = New Size(CInt(m_Document.Bounds.Width * ScaleX), CInt(m_Document.Bounds.Height * ScaleY))
+                AutoScrollPosition = New Point(CInt((centre.X - m_Document.Bounds.X) * ScaleX - ClientSize.Width / 2), _
+                    CInt((centre.Y - m_Document.Bounds.Y) * ScaleY - ClientSize.Height / 2))
+            End If
             ScaleX = factor
             ScaleY = factor
-            If m_Document IsNot Nothing Then
-                AutoScrollMinSize = New Size(CInt(m_Document.Bounds.Width * ScaleX), CInt(m_Document.Bounds.Height * ScaleY))
-            End If
             Invalidate()
         End Sub
 
@@ -71,6 +81,65 @@ Namespace Nevron.Diagram.WinForm
         Private Function IsShown(ByVal layer As NLayer) As Boolean
             Return Not layer.EnableShowInZoomRange OrElse ScaleX >= layer.MinShowZoomFactor
         End Function
+
+        ''' <summary>The topmost shape of the shown layers under a view point, or Nothing.</summary>
+        Private Function HitTest(ByVal location As Point) As NShape
+            If m_Document Is Nothing Then Return Nothing
+            Dim point As PointF = m_Document.SceneToWorld.InvertPoint(location)
+            For i As Integer = m_Document.Layers.Count - 1 To 0 Step -1
+                Dim layer As NLayer = CType(m_Document.Layers(i), NLayer)
+                If Not IsShown(layer) Then Continue For
+                For j As Integer = layer.Children.Count - 1 To 0 Step -1
+                    Dim shape As NShape = TryCast(layer.Children(j), NShape)
+                    If shape Is Nothing Then Continue For
+                    Using path As GraphicsPath = shape.GetPath(), pen As New Pen(Color.Black, 4 / ScaleX)
+                        If (shape.Closed AndAlso path.IsVisible(point)) OrElse path.IsOutlineVisible(point, pen) Then Return shape
+                    End Using
+                Next
+            Next
+            Return Nothing
+        End Function
+
+        ''' <summary>The wheel is left to the program (WorldMap zooms with it), so the view does not scroll with it.</summary>
+        Public Shadows Event MouseWheel As MouseEventHandler
+
+        Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)
+            RaiseEvent MouseWheel(Me, e)
+        End Sub
+
+        ''' <summary>The view takes focus, so that the mouse wheel reaches it.</summary>
+        Protected Overrides Sub OnMouseEnter(ByVal e As EventArgs)
+            MyBase.OnMouseEnter(e)
+            Focus()
+        End Sub
+
+        ''' <summary>Shows the interactivity text of the shape under the mouse as a tooltip.</summary>
+        Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
+            MyBase.OnMouseMove(e)
+            Dim shape As NShape = HitTest(e.Location)
+            If shape IsNot m_HoverShape Then
+                m_HoverShape = shape
+                Dim text As String = shape?.Style.InteractivityStyle?.Tooltip
+                If text Is Nothing Then m_ToolTip.Hide(Me) Else m_ToolTip.Show(text, Me, e.X + 16, e.Y + 16)
+            End If
+        End Sub
+
+        ''' <summary>Raises the document's NodeMouseUp for the shape under the mouse; a handled event is not passed on to MouseUp.</summary>
+        Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
+            Dim shape As NShape = HitTest(e.Location)
+            If shape IsNot Nothing Then
+                Dim args As New NNodeMouseEventArgs() With {.Button = e.Button, .X = e.X, .Y = e.Y, .Node = shape, .HitNode = shape}
+                m_Document.EventSinkService.OnNodeMouseUp(args)
+                If args.Handled Then Return
+            End If
+            MyBase.OnMouseUp(e)
+        End Sub
+
+        Protected Overrides Sub OnMouseClick(ByVal e As MouseEventArgs)
+            MyBase.OnMouseClick(e)
+            Dim shape As NShape = HitTest(e.Location)
+            If shape IsNot Nothing Then m_Document.EventSinkService.OnNodeClick(New NNodeViewEventArgs() With {.Node = shape})
+        End Sub
 
         Private Shared Function FillColor(ByVal element As NDiagramElement) As Color
             Dim fill As NColorFillStyle = TryCast(element.Style.FillStyle, NColorFillStyle)
