@@ -56,16 +56,15 @@ Namespace Nevron.Diagram.WinForm
         ''' document point at the view's centre in place, and repaints.
         ''' </summary>
         Public Sub Zoom(ByVal factor As Single)
+            Dim centre As PointF
+            If m_Document IsNot Nothing Then centre = m_Document.SceneToWorld.InvertPoint(New PointF(ClientSize.Width / 2.0F, ClientSize.Height / 2.0F))
+            ScaleX = factor
+            ScaleY = factor
             If m_Document IsNot Nothing Then
-                Dim centre As PointF = m_Document.SceneToWorld.InvertPoint(New PointF(ClientSize.Width / 2.0F, ClientSize.Height / 2.0F))
-                ScaleX = factor
-                ScaleY = factor
                 AutoScrollMinSize = New Size(CInt(m_Document.Bounds.Width * ScaleX), CInt(m_Document.Bounds.Height * ScaleY))
                 AutoScrollPosition = New Point(CInt((centre.X - m_Document.Bounds.X) * ScaleX - ClientSize.Width / 2), _
                     CInt((centre.Y - m_Document.Bounds.Y) * ScaleY - ClientSize.Height / 2))
             End If
-            ScaleX = factor
-            ScaleY = factor
             Invalidate()
         End Sub
 
