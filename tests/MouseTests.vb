@@ -60,6 +60,12 @@ Public Class MouseTests
         view.Zoom(0.5F)
         Mouse("OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 0, 0, -120))
         Assert.Equal(0.45F, view.ScaleX, 5)
+        ' Five notches out from the start shrink the scale by a tenth each and keep it above zero.
+        view.Zoom(0.05F)
+        For notch As Integer = 1 To 5
+            Mouse("OnMouseWheel", New MouseEventArgs(MouseButtons.None, 0, 0, 0, -120))
+        Next
+        Assert.Equal(0.05F * 0.9F ^ 5, view.ScaleX, 5)
     End Sub
 
     <Fact>

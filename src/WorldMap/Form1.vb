@@ -150,9 +150,10 @@ Partial Public Class Form1
         ' Each notch changes the scale by a tenth of itself, so zooming is proportional: at 0.5,
         ' one notch up gives 0.55 and one notch down gives 0.45.
         Dim scaleDelta As Single = delta * (currentScale / 10)
-        ' Keep the step at least 0.01 so it does not stall at small scales. At the starting scale
-        ' of 0.05 a notch would be 0.005, so it is raised to 0.01 and the scale becomes 0.06.
-        If (Math.Abs(scaleDelta) < 0.01) Then
+        ' Keep the step in at least 0.01 so it does not stall at small scales. At the starting scale
+        ' of 0.05 a notch would be 0.005, so it is raised to 0.01 and the scale becomes 0.06. Steps out
+        ' are not raised, so notch by notch the scale shrinks by a tenth and stays above zero.
+        If (scaleDelta > 0 AndAlso Math.Abs(scaleDelta) < 0.01) Then
             scaleDelta = Math.Sign(scaleDelta) * 0.01
         End If
         Dim scale As Single = currentScale + scaleDelta
