@@ -256,7 +256,7 @@ Partial Public Class Form1
             Dim point As PointF = New PointF(args.X, args.Y)
             ' Converts the view point into document world coordinates.
             Dim worldPos As PointF = worldmap1.SceneToWorld.InvertPoint(point)
-            If TypeOf args.Node Is NShape Then
+            If TypeOf args.Node Is NShape AndAlso System.Diagnostics.Debugger.IsAttached Then
                 System.Diagnostics.Debugger.Break()
             End If
             Dim node As NPolygonPath = TryCast(args.Node, NPolygonPath)
