@@ -129,9 +129,6 @@ Partial Public Class Form1
         'get the country layer
         m_Countries = CType(worldmap1.Layers.GetChildByName("countries"), NLayer)
 
-        Dim fid As Integer = 2
-        Dim ASD As String = CType(riversFile.Features(0).Attributes.ItemArray(0), String)
-
     End Sub
 
     Private Sub NDrawingView1_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NDrawingView1.MouseMove
@@ -252,20 +249,12 @@ Partial Public Class Form1
 
     Private Sub EventSinkService_NodeMouseUp(ByVal args As NNodeMouseEventArgs)
         If args.Button = Windows.Forms.MouseButtons.Left Then
-            'get the location of the mouse down in world units
-            Dim point As PointF = New PointF(args.X, args.Y)
-            ' Converts the view point into document world coordinates.
-            Dim worldPos As PointF = worldmap1.SceneToWorld.InvertPoint(point)
             If TypeOf args.Node Is NShape AndAlso System.Diagnostics.Debugger.IsAttached Then
                 System.Diagnostics.Debugger.Break()
             End If
-            Dim node As NPolygonPath = TryCast(args.Node, NPolygonPath)
-            Dim node1 As NShape = TryCast(args.Node, NShape)
-            Dim node2 As Nevron.Diagram.NCustomPath = TryCast(args.Node, Nevron.Diagram.NCustomPath)
 
             MessageBox.Show("Node: " & args.Node.ToString())
             args.Handled = True
-            Dim typename As String = args.HitNode.GetType().FullName
 
         End If
 

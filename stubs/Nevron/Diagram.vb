@@ -126,9 +126,6 @@ Namespace Nevron.Diagram
     Public Class NNodeMouseEventArgs
         Inherits NNodeViewEventArgs
         Public Button As MouseButtons
-        Public X As Single
-        Public Y As Single
-        Public HitNode As NDiagramElement
         Public Handled As Boolean
     End Class
 

@@ -127,7 +127,7 @@ Namespace Nevron.Diagram.WinForm
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
             Dim shape As NShape = HitTest(e.Location)
             If shape IsNot Nothing Then
-                Dim args As New NNodeMouseEventArgs() With {.Button = e.Button, .X = e.X, .Y = e.Y, .Node = shape, .HitNode = shape}
+                Dim args As New NNodeMouseEventArgs() With {.Button = e.Button, .Node = shape}
                 m_Document.EventSinkService.OnNodeMouseUp(args)
                 If args.Handled Then Return
             End If
