@@ -153,8 +153,7 @@ Partial Public Class Form1
         If (scaleDelta > 0 AndAlso Math.Abs(scaleDelta) < 0.01) Then
             scaleDelta = Math.Sign(scaleDelta) * 0.01
         End If
-        Dim scale As Single = currentScale + scaleDelta
-        NDrawingView1.Zoom(CSng(scale))
+        NDrawingView1.Zoom(currentScale + scaleDelta)
     End Sub
 
     '// Creates style sheets with solid fill styles
@@ -210,8 +209,8 @@ Partial Public Class Form1
         '// Get the center arguments
         Dim radiusX As Single = rect.Width / 2
         Dim radiusY As Single = rect.Height / 2
-        Dim centerX As Single = CSng(rect.X) + radiusX
-        Dim centerY As Single = CSng(rect.Y) + radiusY
+        Dim centerX As Single = rect.X + radiusX
+        Dim centerY As Single = rect.Y + radiusY
 
         '// The angle
         Dim angle1 As Single = CSng(2 * Math.PI / edgeCount)
@@ -327,12 +326,12 @@ Partial Public Class Form1
             Dim country As String = feature.Attributes("CNTRY_NAME").ToString()
             ' These parses throw if an attribute is missing or not numeric. A zero SQKM gives an
             ' infinite density instead of an error.
-            Dim size As Single = [Single].Parse(feature.Attributes("SQKM").ToString())
-            Dim population As Integer = Integer.Parse((feature.Attributes("POP_CNTRY").ToString()))
+            Dim size As Single = Single.Parse(feature.Attributes("SQKM").ToString())
+            Dim population As Integer = Integer.Parse(feature.Attributes("POP_CNTRY").ToString())
             Dim interactivity As NInteractivityStyle = New _
                 NInteractivityStyle(String.Format("{1}{0}======================{0}" & _
                     "Land Area: {2:N} km2{0}Population: {3:N0} people{0}Pop. Density: {4:N} people/km2", _
-                    New Object() {Environment.NewLine, country, size, population, population / size}))
+                    Environment.NewLine, country, size, population, population / size))
 
             '// Setup its interactivity style
             shape.Style.InteractivityStyle = interactivity
