@@ -41,9 +41,9 @@ Partial Public Class Form1
         'set the document background style
         worldmap1.BackgroundStyle.FillStyle = New NColorFillStyle(Color.LightBlue)
 
-        Dim EL As Nevron.Diagram.NDiagramEventSinkService = CType(worldmap1.EventSinkService, NDiagramEventSinkService)
-        AddHandler EL.NodeMouseUp, New NodeMouseEventHandler(AddressOf EventSinkService_NodeMouseUp)
-        AddHandler EL.NodeClick, New NodeViewEventHandler(AddressOf CountryClick)
+        Dim eventSinkService As Nevron.Diagram.NDiagramEventSinkService = CType(worldmap1.EventSinkService, NDiagramEventSinkService)
+        AddHandler eventSinkService.NodeMouseUp, New NodeMouseEventHandler(AddressOf EventSinkService_NodeMouseUp)
+        AddHandler eventSinkService.NodeClick, New NodeViewEventHandler(AddressOf CountryClick)
 
         'create two style sheets
         CreateStyleSheets()
@@ -113,9 +113,9 @@ Partial Public Class Form1
             "COLOR_MAP", COLORS))
 
 
-        Dim S As New NFeatureCallback()
+        Dim callback As New NFeatureCallback()
         ' The callback is set before Import, which creates the shapes it adjusts.
-        m_Map.ShapeImporter.FeatureCreatedCallback = S
+        m_Map.ShapeImporter.FeatureCreatedCallback = callback
 
         'import the map to the document
         m_Map.Import(worldmap1, worldmap1.Bounds)
@@ -261,17 +261,17 @@ Partial Public Class Form1
 
 
     Private Sub NButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NButton1.Click
-        Dim T As Nevron.Dom.NNodeTreeEnumerator
+        Dim enumerator As Nevron.Dom.NNodeTreeEnumerator
 
-        Dim p As NShape = Nothing
-        Dim n As String = "abc"
-        T = New Nevron.Dom.NNodeTreeEnumerator(NDrawingView1, _
+        Dim shape As NShape = Nothing
+        Dim shapeName As String = "abc"
+        enumerator = New Nevron.Dom.NNodeTreeEnumerator(NDrawingView1, _
          Filters.NFilters.TypeNShape, -1, Nevron.Dom.TreeTraversalOrder.BreadthFirst)
 
-        While T.MoveNext
+        While enumerator.MoveNext
 
-            p = T.Current
-            If p.Name = n Then
+            shape = enumerator.Current
+            If shape.Name = shapeName Then
                 Exit Sub
 
             End If
@@ -283,8 +283,8 @@ Partial Public Class Form1
 
 #Region "Mouse Clicks"
     Private Sub CountryClick(ByVal args As NNodeViewEventArgs)
-        Dim N As Nevron.Diagram.NShape = TryCast(args.Node, NShape)
-        TextBox1.Text = N.Name
+        Dim countryShape As Nevron.Diagram.NShape = TryCast(args.Node, NShape)
+        TextBox1.Text = countryShape.Name
 
         MessageBox.Show("Node: " & args.Node.ToString())
     End Sub
@@ -344,12 +344,12 @@ Partial Public Class Form1
             Return True
         End Function
         Private Sub CountryClick(ByVal args As NNodeViewEventArgs)
-            Dim N As Nevron.Diagram.NShape = TryCast(args.Node, NShape)
-            Form1.TextBox1.Text = N.Name
+            Dim countryShape As Nevron.Diagram.NShape = TryCast(args.Node, NShape)
+            Form1.TextBox1.Text = countryShape.Name
         End Sub
         Private Sub OnNode1PropertyChanged(ByVal args As NNodeMouseEventArgs)
-            Dim N As Nevron.Diagram.NShape = TryCast(args.Node, NShape)
-            Form1.TextBox1.Text = N.Name
+            Dim countryShape As Nevron.Diagram.NShape = TryCast(args.Node, NShape)
+            Form1.TextBox1.Text = countryShape.Name
 
         End Sub
         Public Overrides Function OnMultiPolygonCreated(ByVal element As NDiagramElement, ByVal feature As NGisFeature) As Boolean
