@@ -119,9 +119,9 @@ namespace WorldMap
         {
             TimeSpan timeSpan = new TimeSpan(date.Ticks - MapControl.Current.refDate.Ticks);
             double day = 1.0 + timeSpan.TotalDays - 30.0;
-            double solarDeclinationAngle = (2 * Math.PI * (day - 1)) / 365;
+            double dayAngle = (2 * Math.PI * (day - 1)) / 365;
             // At day 1 the angle is 0 and the sum is about -0.4024 rad, roughly -23.05°.
-            return 0.006981 - 0.399912 * Math.Cos(solarDeclinationAngle) + 0.070257 * Math.Sin(solarDeclinationAngle) - 0.006758 * Math.Cos(2 * solarDeclinationAngle) + 0.000907 * Math.Sin(2 * solarDeclinationAngle) - 0.002697 * Math.Cos(3 * solarDeclinationAngle) + 0.00148 * Math.Sin(3 * solarDeclinationAngle);
+            return 0.006981 - 0.399912 * Math.Cos(dayAngle) + 0.070257 * Math.Sin(dayAngle) - 0.006758 * Math.Cos(2 * dayAngle) + 0.000907 * Math.Sin(2 * dayAngle) - 0.002697 * Math.Cos(3 * dayAngle) + 0.00148 * Math.Sin(3 * dayAngle);
         }
 
         internal CityInfo CityFromId(List<CityInfo> cities, int id)

@@ -15,12 +15,12 @@ namespace WorldMap
         /// </summary>
         public static Point PointFromCoords(Size mapSize, double lat, double lng)
         {
-            double latX = mapSize.Width * (180 + lng) / 360.0 % mapSize.Width;
+            double x = mapSize.Width * (180 + lng) / 360.0 % mapSize.Width;
             lat = lat * Math.PI / 180;
-            double latY = Math.Log(Math.Tan((lat / 2) + (Math.PI / 4)));
-            latY = (mapSize.Height / 2) - (mapSize.Width * latY / (2 * Math.PI));
+            double y = Math.Log(Math.Tan((lat / 2) + (Math.PI / 4)));
+            y = (mapSize.Height / 2) - (mapSize.Width * y / (2 * Math.PI));
 
-            return new Point(latX, latY);
+            return new Point(x, y);
         }
 
         /// <summary>
@@ -33,14 +33,14 @@ namespace WorldMap
             double yOffset = mapWidth * 0.04;
             double y = point.Y + yOffset;
 
-            double latRange = 360;
+            double lngRange = 360;
             double multiplier = mapWidth / (2 * Math.PI);
             double height = (mapWidth * 0.5 - y) / multiplier;
 
-            double long_ = (x / mapWidth) * latRange - (latRange / 2);
+            double lng = (x / mapWidth) * lngRange - (lngRange / 2);
             double lat = (180.0 / Math.PI) * ((2 * Math.Atan(Math.Exp(height))) - (Math.PI / 2));
 
-            return new Point(long_, lat);
+            return new Point(lng, lat);
         }
     }
 }
