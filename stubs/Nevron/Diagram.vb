@@ -106,14 +106,6 @@ Namespace Nevron.Diagram
         Public ReadOnly EventSinkService As New NDiagramEventSinkService()
         Public Property Bounds As New NRectangleF(0, 0, 1000, 1000)
         Public Property DesignTimeState As NBinaryState
-        Friend View As WinForm.NDrawingView
-
-        ''' <summary>Maps document coordinates onto the view that shows the document; InvertPoint maps a view point back.</summary>
-        Public ReadOnly Property SceneToWorld As NTransform
-            Get
-                Return New NTransform(View.DocumentToView())
-            End Get
-        End Property
     End Class
 
     Public Delegate Sub NodeMouseEventHandler(ByVal args As NNodeMouseEventArgs)

@@ -84,23 +84,4 @@ Namespace Nevron.GraphicsCore
         End Sub
     End Class
 
-    ''' <summary>A transform between two coordinate spaces.</summary>
-    Public Class NTransform
-        Private ReadOnly m_Matrix As Drawing2D.Matrix
-
-        Public Sub New(ByVal matrix As Drawing2D.Matrix)
-            m_Matrix = matrix
-        End Sub
-
-        ''' <summary>Maps a point through the inverse of the transform.</summary>
-        Public Function InvertPoint(ByVal point As PointF) As PointF
-            Dim points As PointF() = {point}
-            Using inverse As Drawing2D.Matrix = m_Matrix.Clone()
-                inverse.Invert()
-                inverse.TransformPoints(points)
-            End Using
-            Return points(0)
-        End Function
-    End Class
-
 End Namespace

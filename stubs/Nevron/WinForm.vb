@@ -46,7 +46,6 @@ Namespace Nevron.Diagram.WinForm
             End Get
             Set(ByVal value As NDrawingDocument)
                 m_Document = value
-                If value IsNot Nothing Then value.View = Me
                 Zoom(ScaleX)
             End Set
         End Property
@@ -57,7 +56,7 @@ Namespace Nevron.Diagram.WinForm
         ''' </summary>
         Public Sub Zoom(ByVal factor As Single)
             Dim centre As PointF
-            If m_Document IsNot Nothing Then centre = m_Document.SceneToWorld.InvertPoint(New PointF(ClientSize.Width / 2.0F, ClientSize.Height / 2.0F))
+            If m_Document IsNot Nothing Then centre = ViewToDocument(New PointF(ClientSize.Width / 2.0F, ClientSize.Height / 2.0F))
             ScaleX = factor
             ScaleY = factor
             If m_Document IsNot Nothing Then
@@ -69,12 +68,22 @@ Namespace Nevron.Diagram.WinForm
         End Sub
 
         ''' <summary>Document coordinates to view pixels at the current scale and scroll.</summary>
-        Friend Function DocumentToView() As Matrix
+        Private Function DocumentToView() As Matrix
             Dim m As New Matrix()
             m.Translate(AutoScrollPosition.X, AutoScrollPosition.Y)
             m.Scale(ScaleX, ScaleY)
             m.Translate(-m_Document.Bounds.X, -m_Document.Bounds.Y)
             Return m
+        End Function
+
+        ''' <summary>A view point back in document coordinates.</summary>
+        Private Function ViewToDocument(ByVal point As PointF) As PointF
+            Dim points As PointF() = {point}
+            Using inverse As Matrix = DocumentToView()
+                inverse.Invert()
+                inverse.TransformPoints(points)
+            End Using
+            Return points(0)
         End Function
 
         Private Function IsShown(ByVal layer As NLayer) As Boolean
@@ -84,7 +93,7 @@ Namespace Nevron.Diagram.WinForm
         ''' <summary>The topmost shape of the shown layers under a view point, or Nothing.</summary>
         Private Function HitTest(ByVal location As Point) As NShape
             If m_Document Is Nothing Then Return Nothing
-            Dim point As PointF = m_Document.SceneToWorld.InvertPoint(location)
+            Dim point As PointF = ViewToDocument(location)
             For i As Integer = m_Document.Layers.Count - 1 To 0 Step -1
                 Dim layer As NLayer = CType(m_Document.Layers(i), NLayer)
                 If Not IsShown(layer) Then Continue For
